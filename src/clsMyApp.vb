@@ -412,8 +412,8 @@ Public Class clsMyApp
                     ' character n of the Unicode string. IndexOf returns the first match, so
                     ' characters that appear again in the uppercase half map to the lowercase
                     ' letter.
-                    index = "¸µ¶·¹¨¾»¼½Æ©ÊÇÈÉËÐÌÎÏÑªÕÒÓÔÖÝ×ØÜÞãßáâä«èåæçé¬íêëìîóïñòô" & ChrW(173) _
-                    & "øõö÷ùýúûüþ®¸µ¶·¹¡¾»¼½Æ¢ÊÇÈÉËÐÌÎÏÑ£ÕÒÓÔÖÝ×ØÜÞãßáâä¤èåæçé¥íêëìîóïñòô¦øõö÷ùýúûüþ§§".IndexOf(Data.Chars(i))
+                    index = ("¸µ¶·¹¨¾»¼½Æ©ÊÇÈÉËÐÌÎÏÑªÕÒÓÔÖÝ×ØÜÞãßáâä«èåæçé¬íêëìîóïñòô" & ChrW(173) _
+                    & "øõö÷ùýúûüþ®¸µ¶·¹¡¾»¼½Æ¢ÊÇÈÉËÐÌÎÏÑ£ÕÒÓÔÖÝ×ØÜÞãßáâä¤èåæçé¥íêëìîóïñòô¦øõö÷ùýúûüþ§§").IndexOf(Data.Chars(i))
                     ' Characters not found in the table are copied unchanged, so ASCII text passes
                     ' through as is.
                     If index >= 0 Then
@@ -453,8 +453,8 @@ Public Class clsMyApp
                     If index >= 0 Then
                         ' If the tables differ in length, Chars(index) throws, and the Catch below
                         ' returns Nothing instead of text.
-                        st.Append("¸µ¶·¹¨¾»¼½Æ©ÊÇÈÉËÐÌÎÏÑªÕÒÓÔÖÝ×ØÜÞãßáâä«èåæçé¬íêëìîóïñòô" & ChrW(173) _
-                        & "øõö÷ùýúûüþ®¸µ¶·¹¡¾»¼½Æ¢ÊÇÈÉËÐÌÎÏÑ£ÕÒÓÔÖÝ×ØÜÞãßáâä¤èåæçé¥íêëìîóïñòô¦øõö÷ùýúûüþ§§".Chars(index))
+                        st.Append(("¸µ¶·¹¨¾»¼½Æ©ÊÇÈÉËÐÌÎÏÑªÕÒÓÔÖÝ×ØÜÞãßáâä«èåæçé¬íêëìîóïñòô" & ChrW(173) _
+                        & "øõö÷ùýúûüþ®¸µ¶·¹¡¾»¼½Æ¢ÊÇÈÉËÐÌÎÏÑ£ÕÒÓÔÖÝ×ØÜÞãßáâä¤èåæçé¥íêëìîóïñòô¦øõö÷ùýúûüþ§§").Chars(index))
                     Else
                         st.Append(Data.Chars(i))
                     End If
@@ -487,7 +487,7 @@ Public Class clsMyApp
                     ' Noi".
                     index = "áàảãạăắằẳẵặâấầẩẫậéèẻẽẹêếềểễệíìỉĩịóòỏõọôốồổỗộơớờởỡợúùủũụưứừửữựýỳỷỹỵđÁÀẢÃẠĂẮẰẲẴẶÂẤẦẨẪẬÉÈẺẼẸÊẾỀỂỄỆÍÌỈĨỊÓÒỎÕỌÔỐỒỔỖỘƠỚỜỞỠỢÚÙỦŨỤƯỨỪỬỮỰÝỲỶỸỴĐÐ".IndexOf(Data.Chars(i))
                     If index >= 0 Then
-                        st.Append("aaaaaaaaaaaaaaaaaeeeeeeeeeeeiiiiiooooooooooooooooouuuuuuuuuuuyyyyydAAAAAAAAAAAAAAAAAEEEEEEEEEEEIIIIIOOOOOOOOOOOOOOOOOUUUUUUUUUUYYYYYDD".Chars(index))
+                        st.Append("aaaaaaaaaaaaaaaaaeeeeeeeeeeeiiiiiooooooooooooooooouuuuuuuuuuuyyyyydAAAAAAAAAAAAAAAAAEEEEEEEEEEEIIIIIOOOOOOOOOOOOOOOOOUUUUUUUUUUUYYYYYDD".Chars(index))
                     Else
                         st.Append(Data.Chars(i))
                     End If
@@ -629,6 +629,7 @@ Public Class clsMyApp
             glbDatabaseFile = readFormFileConfig(oXMLFrom, CONFIG_NODE_Login & "txtFileAccess")
             glbDatabasePassword = readFormFileConfig(oXMLFrom, CONFIG_NODE_Login & "txtDatabasePassword")
             If glbDatabaseFile = "" Then
+                glbDatabaseFile = "ECUSK2NET.mdb"
             End If
 
             ' Empty backup settings default to "7" and "1", the same values the template writes.
@@ -797,6 +798,7 @@ Public Class clsMyApp
                 oNode.InnerText = Value
             End If
             oXMLDoc.Save(AppStartupPath & "\" & CONFIG_FILE)
+            Return True
 
         Catch ex As Exception
             Return False
@@ -821,7 +823,7 @@ Public Class clsMyApp
 
     Function checkEmtySetDefault(ByVal pr As Object, ByVal DefaultValue As String) As String
         ' Only an empty string triggers the default; whitespace counts as a value.
-        If IsDBNull(pr) Or pr = "" Then
+        If IsDBNull(pr) OrElse pr = "" Then
             Return DefaultValue
         Else
             Return (pr)
@@ -1519,13 +1521,13 @@ Public Class clsMyApp
     End Function
     Public Sub WaitSeconds(ByVal prTime As Integer)
         Dim intCount As Integer = 0
-        Dim secondOld As Integer = 0
+        Dim secondOld As Integer = Second(Now)
 
         Do While (True)
 
             ' The loop exits only when the counter equals prTime, so prTime must be zero or more.
-            ' It busy-waits on the calling thread. The first tick can come almost at once, so the
-            ' wait lasts between prTime-1 and prTime seconds.
+            ' It busy-waits on the calling thread. The first tick comes at the next change of
+            ' second, so the wait lasts between prTime-1 and prTime seconds.
             If intCount = prTime Then
                 Exit Do
             Else
