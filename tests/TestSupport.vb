@@ -16,7 +16,7 @@ Public MustInherit Class TempFolderTest
         Environment.CurrentDirectory = Folder
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
         Environment.CurrentDirectory = previousFolder
         Directory.Delete(Folder, True)
     End Sub
