@@ -225,7 +225,7 @@ Public Class clsMyApp
                 ' On failure glbConn is left holding the unopened connection, and the function
                 ' returns False.
                 glbIsConnnected = False
-                MsgBox(connstr, 0)
+                MsgBox(System.Text.RegularExpressions.Regex.Replace(connstr, "Password =[^;]*", "Password =***"), 0)
                 ErrHandle(ex, "SQLOpenConn")
             Catch exc As Exception
 

@@ -139,12 +139,14 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub SQLOpenConn_SqlServerBranch_FailsHere_AndShowsTheConnectionString()
+    Public Sub SQLOpenConn_SqlServerBranch_FailsHere_AndShowsTheConnectionStringWithoutThePassword()
         app.glbConn.Close()
         Assert.False(app.SQLOpenConn())
         Assert.False(app.glbIsConnnected)
         Assert.StartsWith("frmMsgBox:", closer.Shown(0))
-        Assert.Contains("server=127.0.0.1;User ID=tvan;Password =Secret1;database=TVAN", closer.Shown(0))
+        Assert.Contains("server=127.0.0.1;User ID=tvan;", closer.Shown(0))
+        Assert.Contains(";database=TVAN", closer.Shown(0))
+        Assert.DoesNotContain("Secret1", closer.Shown(0))
         Assert.StartsWith("frmErrHandle:", closer.Shown(1))
     End Sub
 
