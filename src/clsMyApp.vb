@@ -539,10 +539,11 @@ Public Class clsMyApp
         Dim frm As New frmErrHandle
         frm.ex = ex
         frm.msgError = msgError
-        ' This switches title conversion on for the rest of the session, not just for the error
-        ' form.
+        ' This switches title conversion on for the error form only.
+        Dim isFontUnicode As Boolean = glbIsFontUnicode_FormTitle
         glbIsFontUnicode_FormTitle = False
         SetTitleFont(frm)
+        glbIsFontUnicode_FormTitle = isFontUnicode
         frm.ShowDialog()
     End Sub
     Public Sub SaveThongTinDN()

@@ -40,6 +40,7 @@ Public Class FormTests
             Assert.Contains("Lỗi lưu dữ liệu", closer.Shown(0))
             Assert.Contains("Mất kết nối", closer.Shown(0))
         End Using
+        Assert.True(app.glbIsFontUnicode_FormTitle)
         Dim log As String = File.ReadAllText(ErrorLog.LOG_FILE)
         Assert.StartsWith("earlier entry", log)
         Assert.Contains("TestTitle", log)
