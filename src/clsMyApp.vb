@@ -733,6 +733,7 @@ Public Class clsMyApp
             Dim okeyReg As RegistryKey = oRegKey.OpenSubKey(Key)
             If okeyReg IsNot Nothing Then
                 bValue = okeyReg.GetValue(ValueName)
+                okeyReg.Close()
             End If
 
 
@@ -1063,7 +1064,7 @@ Public Class clsMyApp
 
             glbIsFontUnicode_FormTitle = True
 
-        ElseIf sTemp.IndexOf("TIME NEW ROMAN") > 0 Then
+        ElseIf sTemp.IndexOf("TIMES NEW ROMAN") > 0 Then
             glbIsFontUnicode_FormTitle = True
         ElseIf sTemp.IndexOf("ARIAL") > 0 Then
             glbIsFontUnicode_FormTitle = True
@@ -1092,7 +1093,7 @@ Public Class clsMyApp
 
             glbIsFontUnicode_ToolTip = True
 
-        ElseIf sTemp.IndexOf("TIME NEW ROMAN") > 0 Then
+        ElseIf sTemp.IndexOf("TIMES NEW ROMAN") > 0 Then
             glbIsFontUnicode_ToolTip = True
         ElseIf sTemp.IndexOf("ARIAL") > 0 Then
             glbIsFontUnicode_ToolTip = True
