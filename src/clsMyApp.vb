@@ -193,10 +193,9 @@ Public Class clsMyApp
                 'them dong lenh nay vao de ket noi truc tiep den CSDL tren may tinh
                 connstr = "server=" & glbDatabaseServer & ";User ID=" & glbDatabaseUser & ";Password =" & clsMaHoa.GiaiMa(glbDatabasePassword, Key_MaHoa) & ";database=" & glbDatabaseName & ";Connection Reset=FALSE"
 
-                Dim AppName As String = "System.Data.SqlClient"
                 ' The provider factory returns a generic DbConnection, so the rest of the class
                 ' works through DbCommand and DbDataAdapter for both backends.
-                Dim dataFactory As DbProviderFactory = DbProviderFactories.GetFactory(AppName)
+                Dim dataFactory As DbProviderFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
 
                 glbConn = dataFactory.CreateConnection
                 glbConn.ConnectionString = connstr
@@ -235,10 +234,9 @@ Public Class clsMyApp
     End Function
     Public Function SQLUpdateDataset(ByVal SQLString As String, ByVal tableName As String, ByVal myDataSet As DataSet) As Integer
         Try
-            Dim numUpdate As Integer = 0
-
-            ' This method and SQLOpenDataSet reuse glbCommand, glbDataAdapter and glbBuilder,
-            ' which are never created in this class and must be set before the first call.
+            ' This method and SQLOpenDataSet reuse glbCommand, glbDataAdapter and glbBuilder.
+            ' SQLExecuteSQL and SQLExecuteScalar create glbCommand; the adapter and the builder
+            ' are never created in this class and must be set before the first call.
             glbBuilder.Dispose()
             glbCommand.CommandText = SQLString
             glbCommand.Connection = glbConn
@@ -252,8 +250,7 @@ Public Class clsMyApp
             glbBuilder.QuotePrefix = "["
             glbBuilder.QuoteSuffix = "]"
 
-            numUpdate = glbDataAdapter.Update(myDataSet, tableName)
-            Return numUpdate
+            Return glbDataAdapter.Update(myDataSet, tableName)
 
         Catch ex As Exception
             Try
