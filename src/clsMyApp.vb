@@ -339,7 +339,7 @@ Public Class clsMyApp
 
     End Function
     Public Function SQLGetLastID(ByVal tableName As String) As Long
-        Dim myDataSet As New DataSet
+        Dim myDataSet As DataSet
         Try
             ' @@IDENTITY is the last identity value generated on this connection, from any table.
             ' It must run on the same connection right after the insert. tableName only names the
@@ -360,7 +360,7 @@ Public Class clsMyApp
         End Try
     End Function
     Public Function SQLOpenDataTable(ByVal SQLString As String, ByVal tableName As String) As DataTable
-        Dim myDataSet As New DataSet
+        Dim myDataSet As DataSet
         Try
             myDataSet = SQLOpenDataSet(SQLString, tableName)
             ' Returns Nothing when the query fails.
@@ -375,7 +375,7 @@ Public Class clsMyApp
         End Try
     End Function
     Public Function SQLOpenDataRow(ByVal SQLString As String, ByVal tableName As String) As DataRow
-        Dim myDataSet As New DataSet
+        Dim myDataSet As DataSet
         Try
             myDataSet = SQLOpenDataSet(SQLString, tableName)
             ' Only the first row is returned; an empty result gives Nothing.
@@ -493,11 +493,6 @@ Public Class clsMyApp
             End If
 
         Catch ex As Exception
-            Try
-
-            Catch exc As Exception
-
-            End Try
             ' Any failure returns Nothing without logging or showing an error.
             Return Nothing
         End Try
@@ -697,7 +692,6 @@ Public Class clsMyApp
     Function RegReadRegistry_Binary(ByVal Hive As RegistryHive, ByVal Key As String, ByVal ValueName As String) As String
         Try
             Dim oRegKey As RegistryKey = Microsoft.Win32.Registry.ClassesRoot
-            Dim rootRegKey As String = ""
             Dim bValue() As Byte = Nothing
             Dim sTemp As String = ""
             Dim i As Long
@@ -743,12 +737,6 @@ Public Class clsMyApp
 
 
         Catch ex As Exception
-            Try
-
-
-            Catch exc As Exception
-
-            End Try
             Return ""
         End Try
     End Function
@@ -1122,7 +1110,7 @@ Public Class clsMyApp
                     ' Collection.Add throws on a key it already holds, which can happen for an MDI
                     ' child. The surrounding Catch swallows it, and the title has already been
                     ' converted.
-                    ArrForm.Add(frm.Name, frm.Name, Nothing, Nothing)
+                    ArrForm.Add(frm.Name, frm.Name)
                 ElseIf ArrForm.Contains(frm.Name) And isTitleChange Then
                     frm.Text = FontUnicode2TCVN(frm.Text)
 
@@ -1174,8 +1162,7 @@ Public Class clsMyApp
     Public Sub insertMenu(ByVal frm As System.Windows.Forms.Form)
         Dim arrMenu() As String
         Dim i As Integer = 0
-        Dim sMenuName As String
-        Dim ds As New DataSet
+        Dim ds As DataSet
         Dim blnCheck As Boolean = False
         Dim j As Integer
         Dim parentID As Integer
@@ -1185,19 +1172,16 @@ Public Class clsMyApp
             Select Case ctlType
                 Case "System.Windows.Forms.MenuStrip"
                     For Each item In ctl.Items
-                        sMenuName = item.name
                         i = i + 1
                         For Each itemSub In item.DropDownItems
                             Dim itemSubType As String = itemSub.GetType().ToString()
                             If itemSubType = "System.Windows.Forms.ToolStripMenuItem" Then
-                                sMenuName = itemSub.name
                                 i = i + 1
 
                                 For Each itemSub2 In itemSub.DropDownItems
                                     Dim itemSubType2 As String = itemSub2.GetType().ToString()
 
                                     If itemSubType2 = "System.Windows.Forms.ToolStripMenuItem" Then
-                                        sMenuName = itemSub2.name
                                         i = i + 1
 
                                     End If
@@ -1333,9 +1317,6 @@ Public Class clsMyApp
 
 
 
-        ds = New DataSet
-
-        blnCheck = False
         strSQL = "Select Menuid, Menucode from SYSAPPMENU"
         ds = SQLOpenDataSet(strSQL, "Menu")
         If ds.Tables(0).Rows.Count > 0 Then
@@ -1349,7 +1330,7 @@ Public Class clsMyApp
                 ' the form. The leftover empty slot means a row with a blank MenuCode also counts
                 ' as matched.
                 For i = 0 To arrMenu.Length - 1
-                    If Trim(ds.Tables(0).Rows(j).Item("Menucode").ToString) = Trim(arrMenu(i)) Then
+                    If menuCode = Trim(arrMenu(i)) Then
                         blnCheck = True
                         Exit For
                     End If
@@ -1508,7 +1489,7 @@ Public Class clsMyApp
     End Sub
 
     Public Function CheckTable(ByVal TableName As String) As Boolean
-        Dim ds As New DataSet
+        Dim ds As DataSet
         strSQL = "Select * From " & TableName
         ds = SQLOpenDataSet(strSQL, TableName)
         ' Returns True only when the table has rows; an existing but empty table counts as False.
