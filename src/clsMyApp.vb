@@ -1,9 +1,7 @@
-Imports System.Data.SqlClient
 Imports System.Data.OleDb
 Imports System.Data.Common
 Imports System.Xml
 Imports Microsoft.Win32
-Imports System.IO
 ''' <summary>
 ''' Holds the application's shared state: settings loaded from the XML config file, the single open
 ''' database connection and shared command objects, and helpers for SQL, fonts and menus. Every
