@@ -222,7 +222,7 @@ Public Class clsMyApp
                 ' On failure glbConn is left holding the unopened connection, and the function
                 ' returns False.
                 glbIsConnnected = False
-                MsgBox(System.Text.RegularExpressions.Regex.Replace(connstr, "Password =[^;]*", "Password =***"), 0)
+                MsgBox(System.Text.RegularExpressions.Regex.Replace(connstr, "Password =[^;]*", "Password =***"), MsgBoxStyle.OkOnly)
                 ErrHandle(ex, "SQLOpenConn")
             Catch exc As Exception
 
@@ -1426,7 +1426,7 @@ Public Class clsMyApp
                 Return 0
             End If
         Catch ex As Exception
-            MsgBox(ex.ToString, 0)
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly)
         End Try
     End Function
 
@@ -1440,7 +1440,7 @@ Public Class clsMyApp
                 Return 0
             End If
         Catch ex As Exception
-            MsgBox(ex.ToString, 0)
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly)
         End Try
     End Function
 
